@@ -34,7 +34,7 @@ Module DLLFunctions
             m_strpass = m_strpass & "<RELDTTM>" & Format(revstr, "yyyyMMddhhmm") & "</RELDTTM>"
             Dim s As Byte() = File.ReadAllBytes(dllpath)
             Dim a As System.Reflection.Assembly = System.Reflection.Assembly.Load(s)
-            Dim t As Type = a.GetType(UCase(sDLLName + ".MainClass"))
+            Dim t As Type = a.GetType(UCase(sDLLName) + ".MainClass")
             Dim o As Object = Activator.CreateInstance(t)
             If m_type = "OBJECT" Then
                 m_retstr = ""

@@ -7,6 +7,7 @@ Imports System.Security.Cryptography
 
 Module DLLModule
 
+    Public dsnCompType, dsnCompStr, sRelDTTM As String
     Public sAccess, sLinkDoc As String
     Public sInfno As String = ""
     Public sisDemo, sisValidity As Boolean
@@ -145,6 +146,8 @@ Module DLLModule
     Public sSalesPers As Integer
     Private mQuery As String = ""
     Private mErr As String = ""
+    ' key text of the host's password encryption (TripleDES under its MD5 hash)
+    Private Const sCryptKey As String = "OECUSTSMRY"
 
     Public Function GetCategories() As DataTable
         Return getdata(dsnCompType, dsnCompStr, "select * from icitemcate order by catedesc")
@@ -335,5 +338,53 @@ Module DLLModule
         sYearTag = GetElement(CStr(s_formtag), "<YTAG>", "</YTAG>")
     End Sub
 
+    Public Function GetElement(ByVal s_text As String, ByVal s_starttag As String, ByVal s_endtag As String) As String
+        Dim p_start As Integer = InStr(s_text, s_starttag)
+        If p_start = 0 Then Return ""
+        p_start = p_start + Len(s_starttag)
+        Dim p_end As Integer = InStr(p_start, s_text, s_endtag)
+        If p_end = 0 Then Return ""
+        Return Mid(s_text, p_start, p_end - p_start)
+    End Function
+
+    Public Function DecText(ByVal s_text As String) As String
+        If Len(s_text) = 0 Then Return ""
+        Using p_des As New TripleDESCryptoServiceProvider, p_md5 As New MD5CryptoServiceProvider
+            p_des.Key = p_md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(sCryptKey))
+            p_des.Mode = CipherMode.ECB
+            p_des.Padding = PaddingMode.PKCS7
+            Dim p_bytes As Byte() = Convert.FromBase64String(s_text)
+            Return System.Text.Encoding.UTF8.GetString(p_des.CreateDecryptor().TransformFinalBlock(p_bytes, 0, p_bytes.Length))
+        End Using
+    End Function
+
+    ' Returns the rows of s_query; the optional values are bound in order as @p0, @p1, ...
+    ' A failed query gives an empty table, with the error in sErrMessage.
+    Public Function getdata(ByVal s_type As String, ByVal s_connstr As String, ByVal s_query As String, ByVal ParamArray s_values() As Object) As DataTable
+        Dim p_dt As New DataTable
+        Dim p_da As System.Data.Common.DbDataAdapter
+        Select Case UCase(s_type)
+            Case "MYSQL"
+                p_da = New MySqlDataAdapter(s_query, New MySqlConnection(s_connstr))
+            Case "SQL"
+                p_da = New SqlDataAdapter(s_query, New SqlConnection(s_connstr))
+            Case Else
+                p_da = New OleDbDataAdapter(s_query, New OleDbConnection(s_connstr))
+        End Select
+        For i As Integer = 0 To s_values.Length - 1
+            Dim p_para As System.Data.Common.DbParameter = p_da.SelectCommand.CreateParameter()
+            p_para.ParameterName = "@p" & i
+            p_para.Value = s_values(i)
+            p_da.SelectCommand.Parameters.Add(p_para)
+        Next
+        sErrMessage = ""
+        Try
+            p_da.Fill(p_dt)
+        Catch ex As Exception
+            sErrMessage = ex.Message
+        End Try
+        p_da.SelectCommand.Connection.Dispose()
+        Return p_dt
+    End Function
 
 End Module

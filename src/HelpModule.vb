@@ -198,8 +198,8 @@ Module HelpModule
                 sHelpQuery = "select ctrlcode,ctrldesc from glcontrols" + sYearTag + " "
                 sHelpCond1 = "(iscancel is null or iscancel<=0) and (inactive is null or inactive<=0) "
                 sHelpCond2 = ""
-                sHelpOrder = "acctdesc"
-                sHelpColName = "acctdesc"
+                sHelpOrder = "ctrldesc"
+                sHelpColName = "ctrldesc"
                 sHelpRSet = sHelpQuery + "where " + sHelpCond1 + " " + sHelpCond2 + " order by " + sHelpOrder
             Case "CLASSCODE"
                 sHelpCapt = "Find : Assets Classes "
@@ -479,7 +479,7 @@ Module HelpModule
                 sHelpColWidth = "20,60,"
                 sHelpCol = 0
                 sHelpDescCol = 1
-                sHelpQuery = "select a.vochtype+'-'+a.vochno as RefNo,a.vochdate as RefDate," _
+                sHelpQuery = "select concat(a.vochtype,'-',a.vochno) as RefNo,a.vochdate as RefDate," _
                            + "sum(b.netamnt) as InvAmount,c.acctdesc as Customer "
                 sHelpQuery = sHelpQuery + "from (glmast" & sYearTag & " a " _
                            + "left join ictran" & sYearTag & " b on b.brancode=a.brancode and b.vochtype=a.vochtype and b.vochno=a.vochno) "
@@ -510,7 +510,7 @@ Module HelpModule
                 sHelpColWidth = "20,60,"
                 sHelpCol = 0
                 sHelpDescCol = 1
-                sHelpQuery = "select a.vochtype+'-'+a.vochno as RefNo,a.vochdate as RefDate," _
+                sHelpQuery = "select concat(a.vochtype,'-',a.vochno) as RefNo,a.vochdate as RefDate," _
                     + "sum(b.netamnt) as InvAmount,c.acctdesc as Customer "
                 sHelpQuery = sHelpQuery + "from (glmast" & sYearTag & " a " _
                     + "left join ictran" & sYearTag & " b on b.brancode=a.brancode and b.vochtype=a.vochtype and b.vochno=a.vochno) "
