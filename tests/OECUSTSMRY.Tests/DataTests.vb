@@ -1,5 +1,3 @@
-Imports OECUSTSMRY
-
 Public Class DataTests
 
     Private Function Values(ByVal dt As DataTable, ByVal col As String) As String()

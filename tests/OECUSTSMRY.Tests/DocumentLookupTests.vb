@@ -1,5 +1,3 @@
-Imports OECUSTSMRY
-
 Public Class DocumentLookupTests
 
     Public Sub New()

@@ -1,5 +1,3 @@
-Imports OECUSTSMRY
-
 Public Class HelpLookupTests
 
     Public Sub New()

@@ -1,6 +1,3 @@
-Imports System.Security.Cryptography
-Imports OECUSTSMRY
-
 Public Class SessionTests
 
     ' The host's side of <PASSWORD>: TripleDES (ECB, PKCS7) under the MD5 hash of the key text.

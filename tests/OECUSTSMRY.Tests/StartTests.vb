@@ -1,5 +1,3 @@
-Imports OECUSTSMRY
-
 Public Class StartTests
 
     <Fact>

@@ -1,5 +1,3 @@
-Imports OECUSTSMRY
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
