@@ -24,7 +24,7 @@ Public Class FindWind
     End Function
 
     ' Returns the current row's column sHelpCol, or the column named by sHelpRetuCol where the list has it.
-    Friend Sub PickRow()
+    Private Sub PickRow()
         If helpgrid.CurrentRow Is Nothing Then Return
         Dim p_row As DataRowView = CType(helpgrid.CurrentRow.DataBoundItem, DataRowView)
         If p_row.DataView.Table.Columns.Contains(sHelpRetuCol) Then
