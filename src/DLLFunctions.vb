@@ -31,7 +31,7 @@ Module DLLFunctions
         If m_chkform = True Then
             Dim dllpath As String = sComponentPath + "\" + sDLLName + ".dll"
             Dim revstr As Date = File.GetLastWriteTime(sComponentPath + "\" + sDLLName + ".dll")
-            m_strpass = m_strpass & "<RELDTTM>" & Format(revstr, "yyyyMMddhhmm") & "</RELDTTM>"
+            m_strpass = m_strpass & "<RELDTTM>" & Format(revstr, "yyyyMMddHHmm") & "</RELDTTM>"
             Dim s As Byte() = File.ReadAllBytes(dllpath)
             Dim a As System.Reflection.Assembly = System.Reflection.Assembly.Load(s)
             Dim t As Type = a.GetType(UCase(sDLLName) + ".MainClass")

@@ -164,7 +164,7 @@ Module DLLModule
         sUserTag = Trim(sUserTag)
         sDtFormat = "dd/MM/yyyy"
         sDtFormatMMM = "dd/MMM/yyyy"
-        sDtFmtSaveTm = "yyyy/MM/dd hh:mm"
+        sDtFmtSaveTm = "yyyy/MM/dd HH:mm"
         sTimeFmt = "hh:mm"
         sDtFmtSave = "yyyy/MM/dd"
         sDtMask = "##/##/####"
@@ -174,8 +174,8 @@ Module DLLModule
         sDtString = "YYYYMMDD"
         sDTDefaultFMT = "dd/MMM/yyyy"
         sdtqueryiso = "yyyyMMdd"
-        sSuperUserid = "TALMETIA"
-        sSuperUserpwd = "<SUPERUSER_PASSWORD>"
+        sSuperUserid = My.Settings.SuperUserid
+        sSuperUserpwd = My.Settings.SuperUserpwd
         mdatefm = Now
         mdateto = Now
         mcalcdate = Now

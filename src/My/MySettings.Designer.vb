@@ -64,5 +64,23 @@ Namespace My
                 Return CType(Me("templateConnectionString"),String)
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("TALMETIA")>  _
+        Public ReadOnly Property SuperUserid() As String
+            Get
+                Return CType(Me("SuperUserid"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property SuperUserpwd() As String
+            Get
+                Return CType(Me("SuperUserpwd"),String)
+            End Get
+        End Property
     End Class
 End Namespace

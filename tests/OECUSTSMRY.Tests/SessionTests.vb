@@ -25,6 +25,8 @@ Public Class SessionTests
         Assert.Equal({"7", "Ena Traders", "Umar", "A", "/opt/components"}, {sCompId, sCompName, sUserName, sUserType, sComponentPath})
         Assert.Equal(2, snoofbranches)
         Assert.True(IO.Directory.Exists(IO.Path.Combine(sStartupPath, "parameters")))
+        Assert.Equal("2026/12/15 14:30", Format(New Date(2026, 12, 15, 14, 30, 0), sDtFmtSaveTm))
+        Assert.Equal("", sSuperUserpwd)
         InitBranch()
         Assert.Equal("Karachi", sBranDesc)
 

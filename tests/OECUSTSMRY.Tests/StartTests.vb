@@ -20,7 +20,7 @@ Public Class StartTests
     <Fact>
     Public Sub ExecDLLRunsAComponentFromTheComponentFolder()
         sComponentPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
-        Dim stamp = Format(IO.File.GetLastWriteTime(IO.Path.Combine(sComponentPath, "OESTUBCOMP.dll")), "yyyyMMddhhmm")
+        Dim stamp = Format(IO.File.GetLastWriteTime(IO.Path.Combine(sComponentPath, "OESTUBCOMP.dll")), "yyyyMMddHHmm")
         Assert.Equal(stamp, ExecDLL("OESTUBCOMP", "<MDES>Stub</MDES>", "OBJECT"))
 
         Assert.Equal("", ExecDLL("OESTUBCOMP", "<MDES>Stub Form</MDES>", "FORM"))
