@@ -10,40 +10,32 @@ Module DLLFunctions
         sDLLErrMessage = ""
         sDLLNoofErrors = 0
 
-        Dim m_nextform As Boolean = False
-        Dim m_chkform As Boolean = False  '  check whether form exists in the dll
+        Dim m_dllexist As Boolean = False
         Dim m_retstr As String = ""
         Dim m_retobj As Object
-        Dim m_errstr As String = ""
 
-        m_chkform = True
+        m_dllexist = True
         sDLLName = m_dllname
         If Len(Trim(sDLLName)) > 0 Then
-            Dim p_dllexist As Boolean = File.Exists(sComponentPath + "\" + sDLLName + ".dll")
-            If p_dllexist = True Then
-                m_chkform = True
-            Else
-                m_chkform = False
-            End If
+            m_dllexist = File.Exists(sComponentPath + "\" + sDLLName + ".dll")
         End If
 
 
-        If m_chkform = True Then
+        If m_dllexist = True Then
             Dim dllpath As String = sComponentPath + "\" + sDLLName + ".dll"
-            Dim revstr As Date = File.GetLastWriteTime(sComponentPath + "\" + sDLLName + ".dll")
-            m_strpass = m_strpass & "<RELDTTM>" & Format(revstr, "yyyyMMddHHmm") & "</RELDTTM>"
-            Dim s As Byte() = File.ReadAllBytes(dllpath)
-            Dim a As System.Reflection.Assembly = System.Reflection.Assembly.Load(s)
-            Dim t As Type = a.GetType(UCase(sDLLName) + ".MainClass")
-            Dim o As Object = Activator.CreateInstance(t)
+            Dim reldate As Date = File.GetLastWriteTime(sComponentPath + "\" + sDLLName + ".dll")
+            m_strpass = m_strpass & "<RELDTTM>" & Format(reldate, "yyyyMMddHHmm") & "</RELDTTM>"
+            Dim dllbytes As Byte() = File.ReadAllBytes(dllpath)
+            Dim dllassembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(dllbytes)
+            Dim maintype As Type = dllassembly.GetType(UCase(sDLLName) + ".MainClass")
+            Dim mainobj As Object = Activator.CreateInstance(maintype)
             If m_type = "OBJECT" Then
-                m_retstr = ""
-                m_retstr = o.callobject(m_strpass)
+                m_retstr = mainobj.callobject(m_strpass)
             Else
-                m_retobj = o.callform(m_strpass)
+                m_retobj = mainobj.callform(m_strpass)
                 m_retobj.ShowInTaskbar = True
                 m_retobj.Show()
-                o = Nothing
+                mainobj = Nothing
                 m_retobj = Nothing
             End If
         End If
