@@ -540,7 +540,6 @@ Module HelpModule
             Dim objFindWin As New FindWind
             objFindWin.ShowDialog()
         End If
-        HelpShow = sHelpSele
         ' sHelpSele and sHelpText are reset at the start and are not set again in this function. A
         ' pick therefore reaches the caller only if a form opened above changes these module
         ' fields before it closes.
