@@ -23,7 +23,7 @@ Public Class FindWind
         Return getdata(dsnCompType, dsnCompStr, sHelpQuery + " where " + sHelpCond1 + " " + sHelpCond2 + " and " + sHelpColName + " like @p0 " + sHelpQuery2 + " order by " + sHelpOrder, "%" + Trim(findtext.Text) + "%")
     End Function
 
-    ' Returns the current row's column sHelpCol, or the column named by sHelpRetuCol where the list has it.
+    ' Picks the current row: sHelpText takes its column sHelpCol, or the column named by sHelpRetuCol where the list has it.
     Private Sub PickRow()
         If helpgrid.CurrentRow Is Nothing Then Return
         Dim p_row As DataRowView = CType(helpgrid.CurrentRow.DataBoundItem, DataRowView)
