@@ -23,7 +23,7 @@ Module DLLFunctions
 
         If m_dllexist = True Then
             Dim dllpath As String = sComponentPath + "\" + sDLLName + ".dll"
-            Dim reldate As Date = File.GetLastWriteTime(sComponentPath + "\" + sDLLName + ".dll")
+            Dim reldate As Date = File.GetLastWriteTime(dllpath)
             m_strpass = m_strpass & "<RELDTTM>" & Format(reldate, "yyyyMMddHHmm") & "</RELDTTM>"
             Dim dllbytes As Byte() = File.ReadAllBytes(dllpath)
             Dim dllassembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(dllbytes)
